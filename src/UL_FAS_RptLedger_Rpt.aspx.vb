@@ -901,6 +901,7 @@ Public Class UL_FAS_RptLedger_Rpt
         Try
 
             FnRtnColValue = ""
+            If IsNothing(ColnEntVar) Then Exit Function
             For intCntr = 0 To UBound(Me.ColnEntVar)
                 If Me.ColnEntVar(intCntr).Item("NAME") = ItemName Then
                     FnRtnColValue = Me.ColnEntVar(intCntr).Item("INNERTEXT")

@@ -1148,6 +1148,7 @@ Partial Public Class UL_FAS_subLdgr_Rpt
         Dim i As Integer
         Try
             FnRtnColValue = ""
+            If IsNothing(ColnEntVar) Then Exit Function
             For i = 0 To UBound(ColnEntVar)
                 If ColnEntVar(i).Item("NAME") = ItemName Then
                     FnRtnColValue = ColnEntVar(i).Item("INNERTEXT")

@@ -141,7 +141,7 @@ Public Class UL_SampleReport_Rpt
                 StrBckPagName = Request.UrlReferrer.Segments((Request.UrlReferrer.Segments.Length - 1))
             End If
             If (StrBckPagName = "") Then
-                Response.Redirect("~/UI_login.aspx")
+                Response.Redirect("~/UI_login.aspx", False)
                 strScript = "<SCRIPT language='javascript'>window.location.href = '/UI_Logout.aspx'</SCRIPT>"
                 RegisterStartupScript("Login", strScript)
                 Exit Sub
@@ -391,7 +391,7 @@ Public Class UL_SampleReport_Rpt
 
 
 
-                Dim fpath = Configuration.ConfigurationSettings.AppSettings.Get("AUTO_REPORT")
+                Dim fpath = System.Configuration.ConfigurationSettings.AppSettings.Get("AUTO_REPORT")
                 Dim filepath As String = reportname
                 filepath = fpath & filepath & filetype
 

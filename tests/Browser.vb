@@ -1,0 +1,77 @@
+Imports System.Net
+Imports System.Net.Http
+Imports System.Text.RegularExpressions
+
+''' <summary>A browser-like client: keeps its cookies, follows redirects, sends the page it comes from as Referer and posts forms back.</summary>
+Public Class Browser
+    Private ReadOnly ObjClient As HttpClient
+    Private ReadOnly BaseUrl As String
+    Public Url As String = ""
+    Public Html As String = ""
+
+    Public Sub New(Site As SiteFixture)
+        BaseUrl = Site.BaseUrl
+        ObjClient = New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer})
+    End Sub
+
+    Public Function [Get](StrPath As String) As String
+        Return Send(New HttpRequestMessage(HttpMethod.Get, BaseUrl & StrPath))
+    End Function
+
+    ''' <summary>Posts the current page's form with its fields, changed by Fields, as the given button does.</summary>
+    Public Function Post(StrButton As String, ParamArray Fields() As (Name As String, Value As String)) As String
+        Dim DicForm As Dictionary(Of String, String) = FormFields()
+        For Each Fld In Fields
+            DicForm(Fld.Name) = Fld.Value
+        Next
+        DicForm(StrButton) = ""
+        Dim StrAction As String = WebUtility.HtmlDecode(Regex.Match(Html, "<form[^>]*action=""([^""]*)""").Groups(1).Value)
+        Return Send(New HttpRequestMessage(HttpMethod.Post, New Uri(New Uri(Url), StrAction)) With {.Content = New FormUrlEncodedContent(DicForm)})
+    End Function
+
+    Private Function Send(ObjRequest As HttpRequestMessage) As String
+        If Url <> "" Then ObjRequest.Headers.Referrer = New Uri(Url)
+        Dim ObjResponse As HttpResponseMessage = ObjClient.SendAsync(ObjRequest).Result
+        Url = ObjResponse.RequestMessage.RequestUri.ToString()
+        Html = ObjResponse.Content.ReadAsStringAsync().Result
+        Return Html
+    End Function
+
+    Public Function FormFields() As Dictionary(Of String, String)
+        Dim DicForm As New Dictionary(Of String, String)
+        For Each ObjInput As Match In Regex.Matches(Html, "<input[^>]*>")
+            Dim StrName As String = Regex.Match(ObjInput.Value, "name=""([^""]*)""").Groups(1).Value
+            Dim StrType As String = Regex.Match(ObjInput.Value, "type=""([^""]*)""").Groups(1).Value
+            If StrName <> "" AndAlso (StrType = "hidden" OrElse StrType = "text" OrElse StrType = "password") Then
+                DicForm(StrName) = WebUtility.HtmlDecode(Regex.Match(ObjInput.Value, "value=""([^""]*)""").Groups(1).Value)
+            End If
+        Next
+        For Each ObjSelect As Match In Regex.Matches(Html, "<select name=""([^""]*)"".*?</select>", RegexOptions.Singleline)
+            DicForm(ObjSelect.Groups(1).Value) = Regex.Match(ObjSelect.Value, "<option selected=""selected"" value=""([^""]*)""").Groups(1).Value
+        Next
+        Return DicForm
+    End Function
+
+    ''' <summary>Text of the element with that id (span, td, h3 ...), or the value of the input with that id.</summary>
+    Public Function Field(StrId As String) As String
+        Dim ObjMatch As Match = Regex.Match(Html, "<(\w+)[^>]*\bid=""" & StrId & """[^>]*>")
+        If ObjMatch.Groups(1).Value = "input" Then Return WebUtility.HtmlDecode(Regex.Match(ObjMatch.Value, "value=""([^""]*)""").Groups(1).Value)
+        Return WebUtility.HtmlDecode(Regex.Match(Html.Substring(ObjMatch.Index + ObjMatch.Length), "^([^<]*)").Groups(1).Value)
+    End Function
+
+    Public Function SignIn(StrUser As String, StrPassword As String) As String
+        [Get]("/UI_login.aspx")
+        Return Post("btnLogin", ("txtUsrId", StrUser), ("txtPassword", StrPassword))
+    End Function
+
+    ''' <summary>Follows the menu links with these texts from the top menu.</summary>
+    Public Function Follow(ParamArray ArrLinks() As String) As String
+        [Get]("/UI_MainPage.aspx")
+        For Each StrLink As String In ArrLinks
+            Dim StrHref As String = Regex.Match(Html, "<a href=""([^""]*)"">" & Regex.Escape(StrLink) & "</a>").Groups(1).Value
+            If StrHref = "" Then Throw New Exception("no menu link " & StrLink & " in " & Url)
+            [Get](WebUtility.HtmlDecode(StrHref))
+        Next
+        Return Html
+    End Function
+End Class
