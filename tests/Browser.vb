@@ -39,7 +39,7 @@ Public Class Browser
 
     Public Function FormFields() As Dictionary(Of String, String)
         Dim DicForm As New Dictionary(Of String, String)
-        For Each ObjInput As Match In Regex.Matches(Html, "<input[^>]*>")
+        For Each ObjInput As Match In Regex.Matches(Html, "<input(?:[^>""]|""[^""]*"")*>")
             Dim StrName As String = Regex.Match(ObjInput.Value, "name=""([^""]*)""").Groups(1).Value
             Dim StrType As String = Regex.Match(ObjInput.Value, "type=""([^""]*)""").Groups(1).Value
             If StrName <> "" AndAlso (StrType = "hidden" OrElse StrType = "text" OrElse StrType = "password") Then
@@ -73,5 +73,18 @@ Public Class Browser
             [Get](WebUtility.HtmlDecode(StrHref))
         Next
         Return Html
+    End Function
+
+    ''' <summary>The rows of the report that the page opens in a new window (header row first), or Nothing when it opens none.</summary>
+    Public Function Report() As List(Of String())
+        Dim StrUrl As String = Regex.Match(Html, "window\.open\('([^']*)'").Groups(1).Value
+        If StrUrl = "" Then Return Nothing
+        Dim StrReport As String = New HttpClient().GetStringAsync(BaseUrl & StrUrl).Result
+        Return Regex.Matches(StrReport, "<tr>(.*?)</tr>").Select(Function(Row) Regex.Matches(Row.Groups(1).Value, "<t[hd]>([^<]*)</t[hd]>").Select(Function(Cell) WebUtility.HtmlDecode(Cell.Groups(1).Value)).ToArray()).ToList()
+    End Function
+
+    ''' <summary>The messages that the page shows through FnDispMsg or FnDispMsg1.</summary>
+    Public Function Messages() As String
+        Return Regex.Match(Html, "FnDispMsg1?\('([^']*)'").Groups(1).Value
     End Function
 End Class
