@@ -30,7 +30,7 @@
     <div id="divKeyF" runat="server" class="toolbar"></div>
     <table class="fields">
         <tr><td><asp:Label id="LTXTBrID" runat="server" /></td>
-            <td><TT:TTtext id="TXTBrID" runat="server" /><input type="button" id="TTFTXTBrID" runat="server" class="hidden" /> <asp:TextBox id="DTXTBrID" runat="server" ReadOnly="true" /></td></tr>
+            <td><TT:TTtext id="TXTBrID" runat="server" onchange="document.getElementById('btnHidden').click()" /><input type="button" id="TTFTXTBrID" runat="server" class="hidden" /> <asp:TextBox id="DTXTBrID" runat="server" ReadOnly="true" /></td></tr>
         <tr><td><asp:Label id="LCBOOptionType" runat="server" /></td>
             <td><asp:DropDownList id="CBOOptionType" runat="server" /> <input type="submit" id="btnAutoGenerate" runat="server" value="Export" /> <asp:Label id="VCBOOptionType" runat="server" /></td></tr>
         <tr><td><asp:Label id="LTTDFromDate" runat="server" Text="From Date" /></td>

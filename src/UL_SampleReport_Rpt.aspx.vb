@@ -585,6 +585,7 @@ Public Class UL_SampleReport_Rpt
                     System.Web.HttpContext.Current.Response.SuppressContent = True
                     System.Web.HttpContext.Current.ApplicationInstance.CompleteRequest()
                 Else
+                    StrRtnErrMsg = res(1)
                     Dim strChildPage As String = "ok"
                     strChildPage = "ok"
                     Dim strChildPage2 As String = "ok"

@@ -8,6 +8,7 @@ Public Class Browser
     Private ReadOnly BaseUrl As String
     Public Url As String = ""
     Public Html As String = ""
+    Public ContentType As String = ""
 
     Public Sub New(Site As SiteFixture)
         BaseUrl = Site.BaseUrl
@@ -34,6 +35,7 @@ Public Class Browser
         Dim ObjResponse As HttpResponseMessage = ObjClient.SendAsync(ObjRequest).Result
         Url = ObjResponse.RequestMessage.RequestUri.ToString()
         Html = ObjResponse.Content.ReadAsStringAsync().Result
+        ContentType = ObjResponse.Content.Headers.ContentType?.MediaType
         Return Html
     End Function
 

@@ -80,12 +80,62 @@ Namespace OM_Reports
             End Try
         End Function
 
+        ''' <summary>UI events; btnHidden ServerClick looks up the branch: DBrID gets its name, an unknown one a VALIDATIONS message.</summary>
         Public Function FnCallFrmUIEvent(ByVal StrXml As String, ByVal StrCtlName As String, ByVal StrEventName As String, ByVal blnOverride As Boolean) As String()
-            Throw New NotImplementedException("Branch lookup: issue 4")
+            Dim ColnEntVar() As Collection
+            Dim dsFlds As DataSet
+            Dim StrErrMsg, StrBrId As String
+            Dim XErr As XmlDocument
+            Dim dsBranch As DataSet
+            Try
+                objXmlMsg.FuncGetXMLString(StrXml, ColnEntVar, dsFlds, StrErrMsg, StrXmlSchema)
+                XErr = FnErrDoc(StrErrMsg)
+                If StrCtlName = "btnHidden" AndAlso StrEventName = "ServerClick" AndAlso dsFlds.Tables("TBLCONTROL").Columns.Contains("DBrID") Then
+                    StrBrId = FnCtlValue(dsFlds.Tables("TBLCONTROL").Rows(0), "BrID")
+                    dsBranch = ObjWELNONO.FnGetDataSet("SELECT BRNAME FROM BRANCH WHERE BRID = @p0", StrBrId)
+                    dsFlds.Tables("TBLCONTROL").Rows(0)("DBrID") = ""
+                    If dsBranch.Tables(0).Rows.Count > 0 Then
+                        dsFlds.Tables("TBLCONTROL").Rows(0)("DBrID") = dsBranch.Tables(0).Rows(0)("BRNAME")
+                    ElseIf StrBrId <> "" Then
+                        ProcAddMsg(XErr, "VALIDATIONS", FnCaption("BrID") & " " & StrBrId & " does not exist")
+                        Return New String() {"1", objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, FnErrText(XErr))}
+                    End If
+                End If
+                Return New String() {"-1", objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, FnErrText(XErr))}
+            Catch
+                Throw
+            End Try
         End Function
 
+        ''' <summary>
+        ''' Export: the chosen report's rows with the columns BRNAMETITLE, RPTTITLE and RPTAUTOFORMAT as DataSet XML, status "CSV"
+        ''' for a CSV report, "-1" for the other formats; else (conditions, warning, no rows) another status and the ERRMSG block.
+        ''' </summary>
         Public Function FnSetToDBAutoExcel(ByVal StrXml As String, ByVal blnOverride As Boolean) As String()
-            Throw New NotImplementedException("Export: issue 4")
+            Dim ColnEntVar() As Collection
+            Dim dsFlds As DataSet
+            Dim StrErrMsg As String
+            Dim XErr As XmlDocument
+            Dim dtReport As DataTable
+            Dim drDef, drBranch As DataRow
+            Try
+                objXmlMsg.FuncGetXMLString(StrXml, ColnEntVar, dsFlds, StrErrMsg, StrXmlSchema)
+                XErr = FnErrDoc(StrErrMsg)
+                dtReport = FnReportData(ColnEntVar, dsFlds, blnOverride, XErr, drDef, drBranch)
+                If dtReport IsNot Nothing AndAlso dtReport.Rows.Count = 0 Then ProcAddMsg(XErr, "PROCESS", "No rows for the conditions given")
+                If dtReport Is Nothing OrElse dtReport.Rows.Count = 0 Then Return New String() {"1", FnErrText(XErr)}
+                dtReport.Columns.Add("BRNAMETITLE").DefaultValue = drBranch("BRNAME") & " (" & drBranch("BRID") & ")"
+                dtReport.Columns.Add("RPTTITLE").DefaultValue = drDef("TITLE")
+                dtReport.Columns.Add("RPTAUTOFORMAT").DefaultValue = drDef("FORMAT")
+                For Each drRow As DataRow In dtReport.Rows
+                    For Each StrName As String In New String() {"BRNAMETITLE", "RPTTITLE", "RPTAUTOFORMAT"}
+                        drRow(StrName) = dtReport.Columns(StrName).DefaultValue
+                    Next
+                Next
+                Return New String() {IIf(drDef("FORMAT") = "CSV", "CSV", "-1"), dtReport.DataSet.GetXml()}
+            Catch
+                Throw
+            End Try
         End Function
 #End Region
 
