@@ -7,7 +7,7 @@ Public Class UI_MainPage
 
     Private ObjOmMgr As New OM_MainPage
 
-    ''' <summary>Lists the items of menu MID (the top menu when none) that the job role holds.</summary>
+    ''' <summary>Lists the items of menu MID (the top menu when none) that the job role holds; a Parent click that lands here is done.</summary>
     Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim dsMenu As DataSet
         Dim objLink As System.Web.UI.HtmlControls.HtmlAnchor
@@ -17,6 +17,7 @@ Public Class UI_MainPage
                 Response.Redirect("/UI_login.aspx", False)
                 Exit Sub
             End If
+            Session.Remove("BtnTriggered")
             LBLCmpName.Text = Server.HtmlEncode(Session("evCmpName"))
             lblUsr.Text = Server.HtmlEncode(Session("evUsrId") & "[" & Session("evJobRole") & "]")
             dsMenu = ObjOmMgr.FnGetMenuItems(CType(Request.QueryString("MID"), String), CType(Session("evJobRole"), String))

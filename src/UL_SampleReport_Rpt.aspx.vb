@@ -1678,6 +1678,7 @@ Public Class UL_SampleReport_Rpt
                     Case 4
                         TTDFromDate.Text = KeyArr(4).ToString
                     Case 5
+                        CBOOptionType.ClearSelection()
                         CBOOptionType.Items.FindByValue(KeyArr(5).ToString).Selected = True
                     Case 6
                         TTDAsOnDate.Text = KeyArr(6).ToString

@@ -15,8 +15,44 @@ Public Class clsUIFunctions
         End Try
     End Function
 
+    ''' <summary>
+    ''' GetIt: StrGetIt is a screen's acronym, then optionally a mode and key values, split by FnGetDelimiter("GetIt").
+    ''' Nothing for an unknown acronym or one the job role lacks; else the screen's menu item, where PageType is the URL
+    ''' to redirect to, or a script opening it in a new window when there is more than the acronym and ScrType is EV or N.
+    ''' </summary>
     Public Function FnGetItCommon(ByVal StrGetIt As String, ByVal StrCurScrId As String, ByVal StrUsrId As String, ByVal StrJobRole As String) As Collection
-        Throw New NotImplementedException("GetIt: issue 5")
+        Dim StrSep As String = FnGetDelimiter("GetIt")
+        Dim ArrParts() As String = Split(StrGetIt, StrSep)
+        Dim dsMenu As DataSet
+        Dim drMenu As DataRow
+        Dim ColnGetIt As New Collection
+        Dim StrUrl As String
+        Try
+            dsMenu = New DAL_WELNONO.clsWELNONO().FnGetDataSet("SELECT M.MNUID, M.SCRID, M.MENUPATH, R.ACCESSRIGHTS, M.LINK, M.ACRONYM, M.SCRTYPE FROM MENU M " & _
+                                                              "JOIN MENURIGHTS R ON R.MNUID = M.MNUID WHERE M.ACRONYM = @p0 AND R.JOBROLE = @p1", ArrParts(0).Trim, StrJobRole)
+            If dsMenu.Tables(0).Rows.Count = 0 Then Return Nothing
+            drMenu = dsMenu.Tables(0).Rows(0)
+            StrUrl = drMenu("LINK") & "?ACR=" & System.Web.HttpUtility.UrlEncode(drMenu("ACCESSRIGHTS")) & "&MID=" & System.Web.HttpUtility.UrlEncode(drMenu("MNUID")) & _
+                     "&SCR=" & System.Web.HttpUtility.UrlEncode(drMenu("SCRID")) & "&MPT=" & System.Web.HttpUtility.UrlEncode(drMenu("MENUPATH"))
+            ColnGetIt.Add(-1, "HasValues")
+            ColnGetIt.Add(drMenu("MNUID"), "MnuId")
+            ColnGetIt.Add(drMenu("SCRID"), "ScreenId")
+            ColnGetIt.Add(drMenu("MENUPATH"), "MenuPath")
+            ColnGetIt.Add(drMenu("ACCESSRIGHTS"), "AccessRights")
+            ColnGetIt.Add(drMenu("ACRONYM"), "ScrAcronym")
+            ColnGetIt.Add(drMenu("SCRTYPE"), "ScrType")
+            ColnGetIt.Add(If(ArrParts.Length > 1, ArrParts(1).Trim, ""), "Mode")
+            ColnGetIt.Add(String.Join(StrSep, ArrParts.Skip(2)), "KeyFields")
+            ColnGetIt.Add(ArrParts.Length, "SplitLength")
+            If ArrParts.Length > 1 AndAlso (drMenu("SCRTYPE") = "EV" OrElse drMenu("SCRTYPE") = "N") Then
+                ColnGetIt.Add("<script language='javascript'>window.open('" & StrUrl & "','GetIt')</script>", "PageType")
+            Else
+                ColnGetIt.Add(StrUrl, "PageType")
+            End If
+            Return ColnGetIt
+        Catch
+            Throw
+        End Try
     End Function
 
 End Class

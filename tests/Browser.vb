@@ -49,7 +49,9 @@ Public Class Browser
             End If
         Next
         For Each ObjSelect As Match In Regex.Matches(Html, "<select name=""([^""]*)"".*?</select>", RegexOptions.Singleline)
-            DicForm(ObjSelect.Groups(1).Value) = Regex.Match(ObjSelect.Value, "<option selected=""selected"" value=""([^""]*)""").Groups(1).Value
+            Dim ObjOption As Match = Regex.Match(ObjSelect.Value, "<option selected=""selected"" value=""([^""]*)""")
+            If Not ObjOption.Success Then ObjOption = Regex.Match(ObjSelect.Value, "<option value=""([^""]*)""")
+            If ObjOption.Success Then DicForm(ObjSelect.Groups(1).Value) = ObjOption.Groups(1).Value
         Next
         Return DicForm
     End Function

@@ -13,12 +13,26 @@ Public Class OM_MainPage
         End Try
     End Function
 
+    ''' <summary>A menu row as the screens read it: MId, ScrId, MenuPath, AccessRights (of the job role, @p0), link, MnuType.</summary>
+    Private Const StrMenuRow As String = "SELECT P.MNUID AS MId, P.SCRID AS ScrId, P.MENUPATH AS MenuPath, COALESCE(R.ACCESSRIGHTS, '') AS AccessRights, P.LINK AS link, P.MNUTYPE AS MnuType " & _
+                                         "FROM MENU P LEFT JOIN MENURIGHTS R ON R.MNUID = P.MNUID AND R.JOBROLE = @p0 "
+
+    ''' <summary>The menu row above menu item StrMnuId.</summary>
     Public Function FnGetUpMenuDetl(ByVal StrKey As String, ByVal StrMnuId As String, ByVal StrUsrId As String, ByVal StrJobRole As String) As DataSet
-        Throw New NotImplementedException("Parent menu: issue 5")
+        Try
+            Return ObjWELNONO.FnGetDataSet(StrMenuRow & "WHERE P.MNUID = (SELECT PARENTID FROM MENU WHERE MNUID = @p1)", StrJobRole, StrMnuId)
+        Catch
+            Throw
+        End Try
     End Function
 
+    ''' <summary>The top menu row.</summary>
     Public Function FnGetTopMenuDetl(ByVal StrKey As String, ByVal StrMnuId As String, ByVal StrUsrId As String, ByVal StrJobRole As String) As DataSet
-        Throw New NotImplementedException("Top menu: issue 5")
+        Try
+            Return ObjWELNONO.FnGetDataSet(StrMenuRow & "WHERE P.PARENTID IS NULL", StrJobRole)
+        Catch
+            Throw
+        End Try
     End Function
 
 End Class
