@@ -87,15 +87,17 @@ Namespace OM_Reports
             Dim StrErrMsg, StrBrId As String
             Dim XErr As XmlDocument
             Dim dsBranch As DataSet
+            Dim drCtl As DataRow
             Try
                 objXmlMsg.FuncGetXMLString(StrXml, ColnEntVar, dsFlds, StrErrMsg, StrXmlSchema)
                 XErr = FnErrDoc(StrErrMsg)
-                If StrCtlName = "btnHidden" AndAlso StrEventName = "ServerClick" AndAlso dsFlds.Tables("TBLCONTROL").Columns.Contains("DBrID") Then
-                    StrBrId = FnCtlValue(dsFlds.Tables("TBLCONTROL").Rows(0), "BrID")
+                drCtl = dsFlds.Tables("TBLCONTROL").Rows(0)
+                If StrCtlName = "btnHidden" AndAlso StrEventName = "ServerClick" AndAlso drCtl.Table.Columns.Contains("DBrID") Then
+                    StrBrId = FnCtlValue(drCtl, "BrID")
                     dsBranch = ObjWELNONO.FnGetDataSet("SELECT BRNAME FROM BRANCH WHERE BRID = @p0", StrBrId)
-                    dsFlds.Tables("TBLCONTROL").Rows(0)("DBrID") = ""
+                    drCtl("DBrID") = ""
                     If dsBranch.Tables(0).Rows.Count > 0 Then
-                        dsFlds.Tables("TBLCONTROL").Rows(0)("DBrID") = dsBranch.Tables(0).Rows(0)("BRNAME")
+                        drCtl("DBrID") = dsBranch.Tables(0).Rows(0)("BRNAME")
                     ElseIf StrBrId <> "" Then
                         ProcAddMsg(XErr, "VALIDATIONS", FnCaption("BrID") & " " & StrBrId & " does not exist")
                         Return New String() {"1", objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, FnErrText(XErr))}
@@ -124,12 +126,12 @@ Namespace OM_Reports
                 dtReport = FnReportData(ColnEntVar, dsFlds, blnOverride, XErr, drDef, drBranch)
                 If dtReport IsNot Nothing AndAlso dtReport.Rows.Count = 0 Then ProcAddMsg(XErr, "PROCESS", "No rows for the conditions given")
                 If dtReport Is Nothing OrElse dtReport.Rows.Count = 0 Then Return New String() {"1", FnErrText(XErr)}
-                dtReport.Columns.Add("BRNAMETITLE").DefaultValue = drBranch("BRNAME") & " (" & drBranch("BRID") & ")"
-                dtReport.Columns.Add("RPTTITLE").DefaultValue = drDef("TITLE")
-                dtReport.Columns.Add("RPTAUTOFORMAT").DefaultValue = drDef("FORMAT")
-                For Each drRow As DataRow In dtReport.Rows
-                    For Each StrName As String In New String() {"BRNAMETITLE", "RPTTITLE", "RPTAUTOFORMAT"}
-                        drRow(StrName) = dtReport.Columns(StrName).DefaultValue
+                Dim ArrNames() As String = {"BRNAMETITLE", "RPTTITLE", "RPTAUTOFORMAT"}
+                Dim ArrTitles() As Object = {drBranch("BRNAME") & " (" & drBranch("BRID") & ")", drDef("TITLE"), drDef("FORMAT")}
+                For IntCol As Integer = 0 To ArrNames.Length - 1
+                    dtReport.Columns.Add(ArrNames(IntCol))
+                    For Each drRow As DataRow In dtReport.Rows
+                        drRow(ArrNames(IntCol)) = ArrTitles(IntCol)
                     Next
                 Next
                 Return New String() {IIf(drDef("FORMAT") = "CSV", "CSV", "-1"), dtReport.DataSet.GetXml()}
