@@ -61,8 +61,8 @@ Public Class SiteFixture
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        ObjProcess.Kill(True)
-        ObjProcess.WaitForExit()
+        Process.Start("kill", "-TERM " & ObjProcess.Id).WaitForExit()
+        If Not ObjProcess.WaitForExit(20000) Then ObjProcess.Kill(True)
     End Sub
 End Class
 
