@@ -27,8 +27,7 @@ Public Class UI_MainPage
                 If drMenu("MnuType") = "M" Then
                     objLink.HRef = drMenu("link")
                 Else
-                    objLink.HRef = drMenu("link") & "?ACR=" & Server.UrlEncode(drMenu("AccessRights")) & "&MID=" & Server.UrlEncode(drMenu("MId")) & _
-                                   "&SCR=" & Server.UrlEncode(drMenu("ScrId")) & "&MPT=" & Server.UrlEncode(drMenu("MenuPath"))
+                    objLink.HRef = ObjOmMgr.FnScreenUrl(drMenu)
                 End If
                 objItem = New System.Web.UI.HtmlControls.HtmlGenericControl("li")
                 objItem.Controls.Add(objLink)

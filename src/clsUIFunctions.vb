@@ -27,24 +27,23 @@ Public Class clsUIFunctions
         Dim drMenu As DataRow
         Dim ColnGetIt As New Collection
         Dim StrUrl As String
+        Dim ObjOmMgr As New OM_MainPage
         Try
-            dsMenu = New DAL_WELNONO.clsWELNONO().FnGetDataSet("SELECT M.MNUID, M.SCRID, M.MENUPATH, R.ACCESSRIGHTS, M.LINK, M.ACRONYM, M.SCRTYPE FROM MENU M " & _
-                                                              "JOIN MENURIGHTS R ON R.MNUID = M.MNUID WHERE M.ACRONYM = @p0 AND R.JOBROLE = @p1", ArrParts(0).Trim, StrJobRole)
+            dsMenu = ObjOmMgr.FnGetScreenByAcronym(ArrParts(0).Trim, StrJobRole)
             If dsMenu.Tables(0).Rows.Count = 0 Then Return Nothing
             drMenu = dsMenu.Tables(0).Rows(0)
-            StrUrl = drMenu("LINK") & "?ACR=" & System.Web.HttpUtility.UrlEncode(drMenu("ACCESSRIGHTS")) & "&MID=" & System.Web.HttpUtility.UrlEncode(drMenu("MNUID")) & _
-                     "&SCR=" & System.Web.HttpUtility.UrlEncode(drMenu("SCRID")) & "&MPT=" & System.Web.HttpUtility.UrlEncode(drMenu("MENUPATH"))
+            StrUrl = ObjOmMgr.FnScreenUrl(drMenu)
             ColnGetIt.Add(-1, "HasValues")
-            ColnGetIt.Add(drMenu("MNUID"), "MnuId")
-            ColnGetIt.Add(drMenu("SCRID"), "ScreenId")
-            ColnGetIt.Add(drMenu("MENUPATH"), "MenuPath")
-            ColnGetIt.Add(drMenu("ACCESSRIGHTS"), "AccessRights")
-            ColnGetIt.Add(drMenu("ACRONYM"), "ScrAcronym")
-            ColnGetIt.Add(drMenu("SCRTYPE"), "ScrType")
+            ColnGetIt.Add(drMenu("MId"), "MnuId")
+            ColnGetIt.Add(drMenu("ScrId"), "ScreenId")
+            ColnGetIt.Add(drMenu("MenuPath"), "MenuPath")
+            ColnGetIt.Add(drMenu("AccessRights"), "AccessRights")
+            ColnGetIt.Add(drMenu("ScrAcronym"), "ScrAcronym")
+            ColnGetIt.Add(drMenu("ScrType"), "ScrType")
             ColnGetIt.Add(If(ArrParts.Length > 1, ArrParts(1).Trim, ""), "Mode")
             ColnGetIt.Add(String.Join(StrSep, ArrParts.Skip(2)), "KeyFields")
             ColnGetIt.Add(ArrParts.Length, "SplitLength")
-            If ArrParts.Length > 1 AndAlso (drMenu("SCRTYPE") = "EV" OrElse drMenu("SCRTYPE") = "N") Then
+            If ArrParts.Length > 1 AndAlso (drMenu("ScrType") = "EV" OrElse drMenu("ScrType") = "N") Then
                 ColnGetIt.Add("<script language='javascript'>window.open('" & StrUrl & "','GetIt')</script>", "PageType")
             Else
                 ColnGetIt.Add(StrUrl, "PageType")

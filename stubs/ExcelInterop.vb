@@ -40,21 +40,19 @@ Namespace Global.Microsoft.Office.Interop.Excel
 
         Public Sub SaveAs(ByVal Path As String)
             Dim StrText As New System.Text.StringBuilder
-            Dim IntLastRow As Integer = 0
-            For Each Key As (Row As Integer, Col As Integer) In ActiveSheet.Values.Keys
-                IntLastRow = Math.Max(IntLastRow, Key.Row)
-            Next
-            For IntRow As Integer = 1 To IntLastRow
-                Dim ArrCells As New List(Of String)
-                For Each Key As (Row As Integer, Col As Integer) In ActiveSheet.Values.Keys
-                    If Key.Row = IntRow Then
-                        While ArrCells.Count < Key.Col - 1
-                            ArrCells.Add("")
-                        End While
-                        ArrCells.Add(CStr(ActiveSheet.Values(Key)))
-                    End If
-                Next
-                StrText.AppendLine(String.Join(vbTab, ArrCells))
+            Dim IntRow As Integer = 1
+            Dim IntCol As Integer = 1
+            For Each Cell In ActiveSheet.Values
+                While IntRow < Cell.Key.Row
+                    StrText.AppendLine()
+                    IntRow += 1
+                    IntCol = 1
+                End While
+                While IntCol < Cell.Key.Col
+                    StrText.Append(vbTab)
+                    IntCol += 1
+                End While
+                StrText.Append(CStr(Cell.Value))
             Next
             System.IO.File.WriteAllText(Path, StrText.ToString())
         End Sub

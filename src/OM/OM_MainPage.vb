@@ -3,19 +3,33 @@ Public Class OM_MainPage
 
     Private ObjWELNONO As New DAL_WELNONO.clsWELNONO
 
-    ''' <summary>The items of a menu (the top menu when none is given) that the job role holds: MId, ScrId, MenuPath, AccessRights, link, MnuType.</summary>
+    ''' <summary>A menu row: MId, ScrId, MenuPath, AccessRights (of the job role, @p0; '' when it lacks the item), link, MnuType, MnuName, ScrAcronym, ScrType.</summary>
+    Private Const StrMenuRow As String = "SELECT P.MNUID AS MId, P.SCRID AS ScrId, P.MENUPATH AS MenuPath, COALESCE(R.ACCESSRIGHTS, '') AS AccessRights, P.LINK AS link, P.MNUTYPE AS MnuType, " & _
+                                         "P.MNUNAME AS MnuName, P.ACRONYM AS ScrAcronym, P.SCRTYPE AS ScrType FROM MENU P LEFT JOIN MENURIGHTS R ON R.MNUID = P.MNUID AND R.JOBROLE = @p0 "
+
+    ''' <summary>The items of a menu (the top menu when none is given) that the job role holds.</summary>
     Public Function FnGetMenuItems(ByVal StrMnuId As String, ByVal StrJobRole As String) As DataSet
         Try
-            Return ObjWELNONO.FnGetDataSet("SELECT M.MNUID AS MId, M.SCRID AS ScrId, M.MENUPATH AS MenuPath, R.ACCESSRIGHTS AS AccessRights, M.LINK AS link, M.MNUTYPE AS MnuType, M.MNUNAME AS MnuName " & _
-                                           "FROM MENU M JOIN MENURIGHTS R ON R.MNUID = M.MNUID WHERE M.PARENTID = COALESCE(NULLIF(@p0, ''), (SELECT MNUID FROM MENU WHERE PARENTID IS NULL)) AND R.JOBROLE = @p1 ORDER BY M.SEQ", StrMnuId, StrJobRole)
+            Return ObjWELNONO.FnGetDataSet(StrMenuRow & "WHERE R.JOBROLE IS NOT NULL AND P.PARENTID = COALESCE(NULLIF(@p1, ''), (SELECT MNUID FROM MENU WHERE PARENTID IS NULL)) ORDER BY P.SEQ", StrJobRole, StrMnuId)
         Catch
             Throw
         End Try
     End Function
 
-    ''' <summary>A menu row as the screens read it: MId, ScrId, MenuPath, AccessRights (of the job role, @p0), link, MnuType.</summary>
-    Private Const StrMenuRow As String = "SELECT P.MNUID AS MId, P.SCRID AS ScrId, P.MENUPATH AS MenuPath, COALESCE(R.ACCESSRIGHTS, '') AS AccessRights, P.LINK AS link, P.MNUTYPE AS MnuType " & _
-                                         "FROM MENU P LEFT JOIN MENURIGHTS R ON R.MNUID = P.MNUID AND R.JOBROLE = @p0 "
+    ''' <summary>The screen of an acronym, when the job role holds it.</summary>
+    Public Function FnGetScreenByAcronym(ByVal StrAcronym As String, ByVal StrJobRole As String) As DataSet
+        Try
+            Return ObjWELNONO.FnGetDataSet(StrMenuRow & "WHERE R.JOBROLE IS NOT NULL AND P.ACRONYM = @p1", StrJobRole, StrAcronym)
+        Catch
+            Throw
+        End Try
+    End Function
+
+    ''' <summary>The URL that opens a screen's menu row: link?ACR=&amp;MID=&amp;SCR=&amp;MPT=.</summary>
+    Public Function FnScreenUrl(ByVal drMenu As DataRow) As String
+        Return drMenu("link") & "?ACR=" & System.Web.HttpUtility.UrlEncode(drMenu("AccessRights")) & "&MID=" & System.Web.HttpUtility.UrlEncode(drMenu("MId")) & _
+               "&SCR=" & System.Web.HttpUtility.UrlEncode(drMenu("ScrId")) & "&MPT=" & System.Web.HttpUtility.UrlEncode(drMenu("MenuPath"))
+    End Function
 
     ''' <summary>The menu row above menu item StrMnuId.</summary>
     Public Function FnGetUpMenuDetl(ByVal StrKey As String, ByVal StrMnuId As String, ByVal StrUsrId As String, ByVal StrJobRole As String) As DataSet

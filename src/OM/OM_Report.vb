@@ -241,6 +241,7 @@ Namespace OM_Reports
         Private Function FnWriteReport(ByVal dtReport As DataTable, ByVal drDef As DataRow, ByVal drBranch As DataRow, ByVal dtCtl As DataTable) As String
             Dim StrHtml As New System.Text.StringBuilder
             Dim StrFolder As String = System.Configuration.ConfigurationManager.AppSettings("REPORT_PATH")
+            Dim StrDir As String = IO.Path.Combine(System.Web.HttpRuntime.AppDomainAppPath, StrFolder)
             Dim StrFile As String = drDef("RPTID") & "_" & Guid.NewGuid().ToString("N") & ".html"
             Try
                 StrHtml.Append("<html><head><title>" & FnHtml(drDef("TITLE")) & "</title></head><body><h2>" & FnHtml(drDef("TITLE")) & "</h2>")
@@ -262,8 +263,8 @@ Namespace OM_Reports
                     StrHtml.Append("</tr>")
                 Next
                 StrHtml.Append("</table></body></html>")
-                IO.Directory.CreateDirectory(IO.Path.Combine(System.Web.HttpRuntime.AppDomainAppPath, StrFolder))
-                IO.File.WriteAllText(IO.Path.Combine(System.Web.HttpRuntime.AppDomainAppPath, StrFolder, StrFile), StrHtml.ToString())
+                IO.Directory.CreateDirectory(StrDir)
+                IO.File.WriteAllText(IO.Path.Combine(StrDir, StrFile), StrHtml.ToString())
                 Return "/" & StrFolder & StrFile
             Catch
                 Throw
