@@ -68,6 +68,14 @@ Public Class Browser
         Return Post("btnLogin", ("txtUsrId", StrUser), ("txtPassword", StrPassword))
     End Function
 
+    ''' <summary>A browser signed in as StrUser (password StrUser and "123") that has followed these menu links.</summary>
+    Public Shared Function OnScreen(Site As SiteFixture, StrUser As String, ParamArray ArrLinks() As String) As Browser
+        Dim ObjBrowser As New Browser(Site)
+        ObjBrowser.SignIn(StrUser, StrUser & "123")
+        ObjBrowser.Follow(ArrLinks)
+        Return ObjBrowser
+    End Function
+
     ''' <summary>Follows the menu links with these texts from the top menu.</summary>
     Public Function Follow(ParamArray ArrLinks() As String) As String
         [Get]("/UI_MainPage.aspx")

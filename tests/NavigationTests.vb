@@ -10,13 +10,6 @@ Public Class NavigationTests
         Me.Site = Site
     End Sub
 
-    Private Function LedgerScreen() As Browser
-        Dim ObjBrowser As New Browser(Site)
-        ObjBrowser.SignIn("admin", "admin123")
-        ObjBrowser.Follow("FAS Reports", "FAS Ledger Report")
-        Return ObjBrowser
-    End Function
-
     ''' <summary>Goes where the page's FnLinkUp sends the browser.</summary>
     Private Shared Sub FollowLinkUp(ObjBrowser As Browser)
         ObjBrowser.Get(Regex.Match(ObjBrowser.Html, "FnLinkUp\('([^']*)'\)").Groups(1).Value)
@@ -24,7 +17,7 @@ Public Class NavigationTests
 
     <Fact>
     Public Sub ParentLandsOnTheScreensMenuAndCloseOnTheTopMenu()
-        Dim ObjBrowser As Browser = LedgerScreen()
+        Dim ObjBrowser As Browser = Browser.OnScreen(Site, "admin", "FAS Reports", "FAS Ledger Report")
         ObjBrowser.Post("BtnParent")
         FollowLinkUp(ObjBrowser)
         Assert.EndsWith("/UI_MainPage.aspx?MID=MNUFAS", ObjBrowser.Url)
@@ -42,7 +35,7 @@ Public Class NavigationTests
 
     <Fact>
     Public Sub GetItGoesToTheScreenOfTheAcronymAndStaysForAnUnknownOne()
-        Dim ObjBrowser As Browser = LedgerScreen()
+        Dim ObjBrowser As Browser = Browser.OnScreen(Site, "admin", "FAS Reports", "FAS Ledger Report")
         ObjBrowser.Post("btnGetIt", ("txtGetIt", "nope"))
         Assert.Contains("MID=MNU101", ObjBrowser.Url)
         Assert.Contains("document.getElementById('txtGetIt').focus()", ObjBrowser.Html)
@@ -54,7 +47,7 @@ Public Class NavigationTests
 
     <Fact>
     Public Sub GetItWithModeExecuteAndKeyValuesRunsTheSampleReport()
-        Dim ObjBrowser As Browser = LedgerScreen()
+        Dim ObjBrowser As Browser = Browser.OnScreen(Site, "admin", "FAS Reports", "FAS Ledger Report")
         ObjBrowser.Post("btnGetIt", ("txtGetIt", "srpt;E;BR001;01/03/2026;TRIALBAL"))
         Dim StrUrl As String = Regex.Match(ObjBrowser.Html, "<script language='javascript'>window\.open\('([^']*)','GetIt'\)</script>").Groups(1).Value
         Assert.StartsWith("/UL_SampleReport_Rpt.aspx?ACR=LEP&MID=MNU201&SCR=SCR201", StrUrl)

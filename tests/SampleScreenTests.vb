@@ -9,16 +9,9 @@ Public Class SampleScreenTests
         Me.Site = Site
     End Sub
 
-    Private Function SampleScreen() As Browser
-        Dim ObjBrowser As New Browser(Site)
-        ObjBrowser.SignIn("admin", "admin123")
-        ObjBrowser.Follow("Sample Reports", "Sample Report")
-        Return ObjBrowser
-    End Function
-
     <Fact>
     Public Sub BranchLookupFillsTheNameAndAnUnknownBranchGivesTheMessage()
-        Dim ObjBrowser As Browser = SampleScreen()
+        Dim ObjBrowser As Browser = Browser.OnScreen(Site, "admin", "Sample Reports", "Sample Report")
         Assert.Contains("id=""TXTBrID"" onchange=""document.getElementById(&#39;btnHidden&#39;).click()""", ObjBrowser.Html)
         ObjBrowser.Post("btnHidden", ("TXTBrID", "BR002"))
         Assert.Equal("Riverside", ObjBrowser.Field("DTXTBrID"))
@@ -29,19 +22,19 @@ Public Class SampleScreenTests
 
     <Fact>
     Public Sub ExportDownloadsTheReportAsCsvOrExcelAndNoRowsGiveTheMessage()
-        Dim ObjBrowser As Browser = SampleScreen()
+        Dim ObjBrowser As Browser = Browser.OnScreen(Site, "admin", "Sample Reports", "Sample Report")
         ObjBrowser.Post("btnAutoGenerate", ("CBOOptionType", "TRIALBAL"), ("TTDFromDate", "01/01/2026"), ("TTDToDate", "31/01/2026"))
         Assert.Equal("text/csv", ObjBrowser.ContentType)
         Assert.Equal("Head Code,Head Name,Debit,Credit" & vbLf & "1001,Cash in Hand,5300,0" & vbLf & "1002,Balances with Banks,10000,0" & vbLf & "2001,Savings Deposits,0,7000",
                      ObjBrowser.Html.Replace(vbCr, "").Trim())
 
-        ObjBrowser = SampleScreen()
+        ObjBrowser = Browser.OnScreen(Site, "admin", "Sample Reports", "Sample Report")
         ObjBrowser.Post("btnAutoGenerate", ("CBOOptionType", "LOANCONS"), ("TTDAsOnDate", "30/06/2026"))
         Assert.Equal("application/vnd.ms-excel", ObjBrowser.ContentType)
         Assert.Contains("Loan ConsolidationHead Office (BR001)", ObjBrowser.Html)
         Assert.Matches("<td>LN001</td><td>PL</td><td>Asha Rao</td><td>50000</td><td>10000</td><td>40000</td>\s*</tr><tr>\s*<td>LN002</td>", ObjBrowser.Html)
 
-        ObjBrowser = SampleScreen()
+        ObjBrowser = Browser.OnScreen(Site, "admin", "Sample Reports", "Sample Report")
         ObjBrowser.Post("btnAutoGenerate", ("CBOOptionType", "LOANCONS"), ("TTDAsOnDate", "30/06/2025"))
         Assert.Equal("text/html", ObjBrowser.ContentType)
         Assert.Equal("<ERRMSG><PROCESS><MSG>No rows for the conditions given</MSG></PROCESS></ERRMSG>", ObjBrowser.Messages())
