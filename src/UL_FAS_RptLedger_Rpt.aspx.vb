@@ -509,13 +509,13 @@ Public Class UL_FAS_RptLedger_Rpt
 
                 Dim StrSibling, StrParentHdn As String
                 StrParentHdn = Me.HdnPageQryStrVal.Value
-                Me.HdnPageQryStrVal.Value = FnChkDBNull(drUpDetl("MId").Trim(), "String") + "|"
-                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("ScrId").Trim(), "String") + "|"
-                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("MenuPath").Trim(), "String") + "|"
-                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("AccessRights").Trim(), "String")
+                Me.HdnPageQryStrVal.Value = FnChkDBNull(drUpDetl("MId"), "String") + "|"
+                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("ScrId"), "String") + "|"
+                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("MenuPath"), "String") + "|"
+                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("AccessRights"), "String")
 
-                StrLnkOpenPg = FnChkDBNull(drUpDetl("link").Trim(), "String")
-                MnuType = FnChkDBNull(drUpDetl("MnuType").Trim(), "String")
+                StrLnkOpenPg = FnChkDBNull(drUpDetl("link"), "String")
+                MnuType = FnChkDBNull(drUpDetl("MnuType"), "String")
                 If MnuType = "M" Then
                     StrLnkAddPg = StrLnkOpenPg
                 Else
@@ -552,13 +552,13 @@ Public Class UL_FAS_RptLedger_Rpt
 
                 Dim StrSibling, StrParentHdn As String
                 StrParentHdn = Me.HdnPageQryStrVal.Value
-                Me.HdnPageQryStrVal.Value = FnChkDBNull(drUpDetl("MId").Trim(), "String") + "|"
-                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("ScrId").Trim(), "String") + "|"
-                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("MenuPath").Trim(), "String") + "|"
-                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("AccessRights").Trim(), "String")
+                Me.HdnPageQryStrVal.Value = FnChkDBNull(drUpDetl("MId"), "String") + "|"
+                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("ScrId"), "String") + "|"
+                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("MenuPath"), "String") + "|"
+                Me.HdnPageQryStrVal.Value += FnChkDBNull(drUpDetl("AccessRights"), "String")
 
-                StrLnkOpenPg = FnChkDBNull(drUpDetl("link").Trim(), "String")
-                MnuType = FnChkDBNull(drUpDetl("MnuType").Trim(), "String")
+                StrLnkOpenPg = FnChkDBNull(drUpDetl("link"), "String")
+                MnuType = FnChkDBNull(drUpDetl("MnuType"), "String")
                 If MnuType = "M" Then
                     StrLnkAddPg = StrLnkOpenPg
                 Else

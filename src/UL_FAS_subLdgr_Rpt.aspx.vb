@@ -628,12 +628,12 @@ Partial Public Class UL_FAS_subLdgr_Rpt
                 Dim DRow As DataRow
                 DRow = DSt.Tables(0).Rows(0)
                 tmpStr = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(DRow("MId").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DRow("ScrId").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DRow("MenuPath").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DRow("AccessRights").Trim(), "String")
-                ScrUrl = FnChkDBNull(DRow("link").Trim(), "String")
-                Mtype = FnChkDBNull(DRow("MnuType").Trim(), "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(DRow("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(DRow("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(DRow("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(DRow("AccessRights"), "String")
+                ScrUrl = FnChkDBNull(DRow("link"), "String")
+                Mtype = FnChkDBNull(DRow("MnuType"), "String")
                 If Mtype = "M" Then
                     ParentPageName = ScrUrl
                 Else
@@ -670,12 +670,12 @@ Partial Public Class UL_FAS_subLdgr_Rpt
                 Dim DRow As DataRow
                 DRow = DSt.Tables(0).Rows(0)
                 tmpStr = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(DRow("MId").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DRow("ScrId").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DRow("MenuPath").Trim(), "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(DRow("AccessRights").Trim(), "String")
-                ScrUrl = FnChkDBNull(DRow("link").Trim(), "String")
-                Mtype = FnChkDBNull(DRow("MnuType").Trim(), "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(DRow("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(DRow("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(DRow("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(DRow("AccessRights"), "String")
+                ScrUrl = FnChkDBNull(DRow("link"), "String")
+                Mtype = FnChkDBNull(DRow("MnuType"), "String")
                 If Mtype = "M" Then
                     ParentPageName = ScrUrl
                 Else

@@ -518,8 +518,8 @@ Public Class UL_SampleReport_Rpt
                         Response.ContentType = "application/vnd.ms-excel"
                     ElseIf autoformate = "AUTOPDF" Then
 
-                        filetype = ".pdf"
-                        Response.ContentType = "application/pdf"
+                        filetype = ".htm"
+                        Response.ContentType = "text/html"
                     ElseIf autoformate = "AUTODOC" Then
 
                         filetype = ".doc"
@@ -527,12 +527,12 @@ Public Class UL_SampleReport_Rpt
 
                     ElseIf autoformate = "AUTOEXCELMORE" Then
 
-                        filetype = ".xlsx"
-                        Response.ContentType = "application/vnd.xlsx"
+                        filetype = ".xls"
+                        Response.ContentType = "application/vnd.ms-excel"
 
                     ElseIf autoformate = "AUTODOCMORE" Then
 
-                        filetype = ".docx"
+                        filetype = ".doc"
                         Response.ContentType = "application/vnd.doc"
 
 
@@ -867,12 +867,12 @@ Public Class UL_SampleReport_Rpt
             If dsMenu.Tables.Count > 0 Then
                 Dim drMenu As DataRow = dsMenu.Tables(0).Rows(0)
                 OldHdnPageQryStrVal = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(drMenu("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("AccessRights").Trim, "String")
-                StrLink = FnChkDBNull(drMenu("link").Trim, "String")
-                StrMnuType = FnChkDBNull(drMenu("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(drMenu("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("AccessRights"), "String")
+                StrLink = FnChkDBNull(drMenu("link"), "String")
+                StrMnuType = FnChkDBNull(drMenu("MnuType"), "String")
                 If StrMnuType = "M" Then
                     StrUrl = StrLink
                 Else
@@ -896,12 +896,12 @@ Public Class UL_SampleReport_Rpt
             If dsMenu.Tables.Count > 0 Then
                 Dim drMenu As DataRow = dsMenu.Tables(0).Rows(0)
                 OldHdnPageQryStrVal = HdnPageQryStrVal.Value
-                HdnPageQryStrVal.Value = FnChkDBNull(drMenu("MId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("ScrId").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("MenuPath").Trim, "String") + "|"
-                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("AccessRights").Trim, "String")
-                StrLink = FnChkDBNull(drMenu("link").Trim, "String")
-                StrMnuType = FnChkDBNull(drMenu("MnuType").Trim, "String")
+                HdnPageQryStrVal.Value = FnChkDBNull(drMenu("MId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("ScrId"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("MenuPath"), "String") + "|"
+                HdnPageQryStrVal.Value += FnChkDBNull(drMenu("AccessRights"), "String")
+                StrLink = FnChkDBNull(drMenu("link"), "String")
+                StrMnuType = FnChkDBNull(drMenu("MnuType"), "String")
                 If StrMnuType = "M" Then
                     StrUrl = StrLink
                 Else
@@ -1173,7 +1173,8 @@ Public Class UL_SampleReport_Rpt
 
         Next
 
-        Return input.Replace(",", " ")
+        If hasQuotes Or hasComma Or input.IndexOfAny(New Char() {ChrW(13), ChrW(10)}) >= 0 Then Return """" & input.Replace("""", """""") & """"
+        Return input
 
     End Function
 #End Region
@@ -1857,8 +1858,12 @@ Public Class UL_SampleReport_Rpt
     Function FnClearCtls()
         Try
             HDNOprBrID.Value = ""
+            TXTBrID.Text = ""
             DTXTBrID.Text = ""
             TTDFromDate.Text = ""
+            TTDToDate.Text = ""
+            TXTAcctID.Text = ""
+            TXTPrdID.Text = ""
             CBOOptionType.ClearSelection()
             TTDAsOnDate.Text = ""
             HDN_HDU_PK_ID.Value = ""
@@ -1900,6 +1905,10 @@ Public Class UL_SampleReport_Rpt
                 .Item("BrID") = ""
                 .Item("OptionType") = ""
                 .Item("AsOnDate") = ""
+                .Item("FromDate") = ""
+                .Item("ToDate") = ""
+                .Item("AcctID") = ""
+                .Item("PrdID") = ""
 
 
             End With

@@ -31,6 +31,11 @@ Public Class NavigationTests
         Assert.EndsWith("/UI_MainPage.aspx?MID=MNU000", ObjBrowser.Url)
         Assert.Contains(">FAS Reports</a>", ObjBrowser.Html)
         Assert.Contains(">Sample Reports</a>", ObjBrowser.Html)
+
+        ObjBrowser = Browser.OnScreen(Site, "admin", "Sample Reports", "Sample Report")
+        ObjBrowser.Post("BtnParent")
+        FollowLinkUp(ObjBrowser)
+        Assert.EndsWith("/UI_MainPage.aspx?MID=MNURPT", ObjBrowser.Url)
     End Sub
 
     <Fact>

@@ -35,6 +35,16 @@ Public Class SampleScreenTests
         Assert.Matches("<td>LN001</td><td>PL</td><td>Asha Rao</td><td>50000</td><td>10000</td><td>40000</td>\s*</tr><tr>\s*<td>LN002</td>", ObjBrowser.Html)
 
         ObjBrowser = Browser.OnScreen(Site, "admin", "Sample Reports", "Sample Report")
+        Site.Query("UPDATE REPORTDEF SET FORMAT = 'AUTOPDF' WHERE RPTID = 'LOANCONS'")
+        Try
+            ObjBrowser.Post("btnAutoGenerate", ("CBOOptionType", "LOANCONS"), ("TTDAsOnDate", "30/06/2026"))
+        Finally
+            Site.Query("UPDATE REPORTDEF SET FORMAT = 'AUTOEXCEL' WHERE RPTID = 'LOANCONS'")
+        End Try
+        Assert.Equal("text/html", ObjBrowser.ContentType)
+        Assert.Contains("<td>LN001</td>", ObjBrowser.Html)
+
+        ObjBrowser = Browser.OnScreen(Site, "admin", "Sample Reports", "Sample Report")
         ObjBrowser.Post("btnAutoGenerate", ("CBOOptionType", "LOANCONS"), ("TTDAsOnDate", "30/06/2025"))
         Assert.Equal("text/html", ObjBrowser.ContentType)
         Assert.Equal("<ERRMSG><PROCESS><MSG>No rows for the conditions given</MSG></PROCESS></ERRMSG>", ObjBrowser.Messages())

@@ -15,12 +15,12 @@ INSERT INTO USERS VALUES ('admin', 'admin123', 'ADMIN', 'BR001', 'EN');
 INSERT INTO USERS VALUES ('clerk', 'clerk123', 'FASUSR', 'BR001', 'EN');
 INSERT INTO USERS VALUES ('marie', 'marie123', 'ADMIN', 'BR002', 'FR');
 
--- MNUTYPE M: a menu (its LINK carries its own query); S: a screen, reached as LINK?ACR=&MID=&SCR=&MPT=
-CREATE TABLE MENU (MNUID TEXT PRIMARY KEY, PARENTID TEXT, SCRID TEXT NOT NULL, MNUNAME TEXT NOT NULL, MENUPATH TEXT NOT NULL,
+-- MNUTYPE M: a menu (no SCRID; its LINK carries its own query); S: a screen, reached as LINK?ACR=&MID=&SCR=&MPT=
+CREATE TABLE MENU (MNUID TEXT PRIMARY KEY, PARENTID TEXT, SCRID TEXT, MNUNAME TEXT NOT NULL, MENUPATH TEXT NOT NULL,
                    LINK TEXT NOT NULL, MNUTYPE TEXT NOT NULL, ACRONYM TEXT, SCRTYPE TEXT, SEQ INTEGER NOT NULL);
-INSERT INTO MENU VALUES ('MNU000', NULL, '', 'Main Menu', 'Main Menu', '/UI_MainPage.aspx?MID=MNU000', 'M', NULL, NULL, 0);
-INSERT INTO MENU VALUES ('MNUFAS', 'MNU000', '', 'FAS Reports', 'Main Menu > FAS Reports', '/UI_MainPage.aspx?MID=MNUFAS', 'M', NULL, NULL, 1);
-INSERT INTO MENU VALUES ('MNURPT', 'MNU000', '', 'Sample Reports', 'Main Menu > Sample Reports', '/UI_MainPage.aspx?MID=MNURPT', 'M', NULL, NULL, 2);
+INSERT INTO MENU VALUES ('MNU000', NULL, NULL, 'Main Menu', 'Main Menu', '/UI_MainPage.aspx?MID=MNU000', 'M', NULL, NULL, 0);
+INSERT INTO MENU VALUES ('MNUFAS', 'MNU000', NULL, 'FAS Reports', 'Main Menu > FAS Reports', '/UI_MainPage.aspx?MID=MNUFAS', 'M', NULL, NULL, 1);
+INSERT INTO MENU VALUES ('MNURPT', 'MNU000', NULL, 'Sample Reports', 'Main Menu > Sample Reports', '/UI_MainPage.aspx?MID=MNURPT', 'M', NULL, NULL, 2);
 INSERT INTO MENU VALUES ('MNU101', 'MNUFAS', 'SCR101', 'FAS Ledger Report', 'Main Menu > FAS Reports > FAS Ledger Report', '/UL_FAS_RptLedger_Rpt.aspx', 'S', 'FLDG', 'N', 1);
 INSERT INTO MENU VALUES ('MNU102', 'MNUFAS', 'SCR102', 'Sub Ledger Report', 'Main Menu > FAS Reports > Sub Ledger Report', '/UL_FAS_subLdgr_Rpt.aspx', 'S', 'FSLG', 'N', 2);
 INSERT INTO MENU VALUES ('MNU201', 'MNURPT', 'SCR201', 'Sample Report', 'Main Menu > Sample Reports > Sample Report', '/UL_SampleReport_Rpt.aspx', 'S', 'SRPT', 'N', 1);
