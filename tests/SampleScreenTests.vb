@@ -21,7 +21,7 @@ Public Class SampleScreenTests
     End Sub
 
     <Fact>
-    Public Sub ExportDownloadsTheReportAsCsvOrExcelAndNoRowsGiveTheMessage()
+    Public Sub ExportDownloadsTheReportAsCsvExcelOrHtmlAndNoRowsGiveTheMessage()
         Dim ObjBrowser As Browser = Browser.OnScreen(Site, "admin", "Sample Reports", "Sample Report")
         ObjBrowser.Post("btnAutoGenerate", ("CBOOptionType", "TRIALBAL"), ("TTDFromDate", "01/01/2026"), ("TTDToDate", "31/01/2026"))
         Assert.Equal("text/csv", ObjBrowser.ContentType)
