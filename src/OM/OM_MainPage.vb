@@ -3,8 +3,8 @@ Public Class OM_MainPage
 
     Private ObjWELNONO As New DAL_WELNONO.clsWELNONO
 
-    ''' <summary>A menu row: MId, ScrId, MenuPath, AccessRights (of the job role, @p0; '' when it lacks the item), link, MnuType, MnuName, ScrAcronym, ScrType.</summary>
-    Private Const StrMenuRow As String = "SELECT P.MNUID AS MId, P.SCRID AS ScrId, P.MENUPATH AS MenuPath, COALESCE(R.ACCESSRIGHTS, '') AS AccessRights, P.LINK AS link, P.MNUTYPE AS MnuType, " & _
+    ''' <summary>A menu row: MId, ScrId, MenuPath, AccessRights (of the job role, @p0; NULL when it lacks the item), link, MnuType, MnuName, ScrAcronym, ScrType.</summary>
+    Private Const StrMenuRow As String = "SELECT P.MNUID AS MId, P.SCRID AS ScrId, P.MENUPATH AS MenuPath, R.ACCESSRIGHTS AS AccessRights, P.LINK AS link, P.MNUTYPE AS MnuType, " & _
                                          "P.MNUNAME AS MnuName, P.ACRONYM AS ScrAcronym, P.SCRTYPE AS ScrType FROM MENU P LEFT JOIN MENURIGHTS R ON R.MNUID = P.MNUID AND R.JOBROLE = @p0 "
 
     ''' <summary>The items of a menu (the top menu when none is given) that the job role holds.</summary>
