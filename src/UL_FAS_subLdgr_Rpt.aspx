@@ -38,8 +38,8 @@
             <td><asp:DropDownList id="CBOToMonth" runat="server" /> <asp:Label id="VCBOToMonth" runat="server" /></td></tr>
         <tr><td><asp:Label id="LTXTToYear" runat="server" /></td>
             <td><TT:TTtext id="TXTToYear" runat="server" MaxLength="4" /> <asp:Label id="VTXTToYear" runat="server" /></td></tr>
-        <tr><td><asp:Label id="LTXTFromHeadTXTCode" runat="server" /></td>
-            <td><TT:TTtext id="TXTFromHeadTXTCode" runat="server" /><input type="button" id="TTFTXTFromHeadTXTCode" runat="server" class="hidden" /> <asp:Label id="VTXTFromHeadTXTCode" runat="server" /></td></tr>
+        <tr><td><asp:Label id="LTXTFromHeadCode" runat="server" /></td>
+            <td><TT:TTtext id="TXTFromHeadCode" runat="server" /><input type="button" id="TTFTXTFromHeadCode" runat="server" class="hidden" /> <asp:Label id="VTXTFromHeadCode" runat="server" /></td></tr>
         <tr><td><asp:Label id="LTXTToHeadCode" runat="server" /></td>
             <td><TT:TTtext id="TXTToHeadCode" runat="server" /><input type="button" id="TTFTXTToHeadCode" runat="server" class="hidden" /> <asp:Label id="VTXTToHeadCode" runat="server" /></td></tr>
     </table>

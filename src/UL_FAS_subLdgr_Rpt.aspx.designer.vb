@@ -428,13 +428,13 @@ Partial Public Class UL_FAS_subLdgr_Rpt
     Protected WithEvents LTXTBrID As Global.System.Web.UI.WebControls.Label
 
     '''<summary>
-    '''LTXTFromHeadTXTCode control.
+    '''LTXTFromHeadCode control.
     '''</summary>
     '''<remarks>
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents LTXTFromHeadTXTCode As Global.System.Web.UI.WebControls.Label
+    Protected WithEvents LTXTFromHeadCode As Global.System.Web.UI.WebControls.Label
 
     '''<summary>
     '''LTXTFromYear control.
@@ -473,13 +473,13 @@ Partial Public Class UL_FAS_subLdgr_Rpt
     Protected WithEvents TTFTXTBrID As Global.System.Web.UI.HtmlControls.HtmlInputButton
 
     '''<summary>
-    '''TTFTXTFromHeadTXTCode control.
+    '''TTFTXTFromHeadCode control.
     '''</summary>
     '''<remarks>
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents TTFTXTFromHeadTXTCode As Global.System.Web.UI.HtmlControls.HtmlInputButton
+    Protected WithEvents TTFTXTFromHeadCode As Global.System.Web.UI.HtmlControls.HtmlInputButton
 
     '''<summary>
     '''TTFTXTToHeadCode control.
@@ -500,13 +500,13 @@ Partial Public Class UL_FAS_subLdgr_Rpt
     Protected WithEvents TXTBrID As Global.TTtext.FRW.TTtext
 
     '''<summary>
-    '''TXTFromHeadTXTCode control.
+    '''TXTFromHeadCode control.
     '''</summary>
     '''<remarks>
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents TXTFromHeadTXTCode As Global.TTtext.FRW.TTtext
+    Protected WithEvents TXTFromHeadCode As Global.TTtext.FRW.TTtext
 
     '''<summary>
     '''TXTFromYear control.
@@ -563,13 +563,13 @@ Partial Public Class UL_FAS_subLdgr_Rpt
     Protected WithEvents VTXTBrID As Global.System.Web.UI.WebControls.Label
 
     '''<summary>
-    '''VTXTFromHeadTXTCode control.
+    '''VTXTFromHeadCode control.
     '''</summary>
     '''<remarks>
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents VTXTFromHeadTXTCode As Global.System.Web.UI.WebControls.Label
+    Protected WithEvents VTXTFromHeadCode As Global.System.Web.UI.WebControls.Label
 
     '''<summary>
     '''VTXTFromYear control.

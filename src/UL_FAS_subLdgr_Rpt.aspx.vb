@@ -1045,7 +1045,7 @@ Partial Public Class UL_FAS_subLdgr_Rpt
             LTXTToHeadCode.Text = FnAsgnCaptn(xmlDoc, "To HeadCode", "ToHeadCode", objTdll.FNReadResource(StrScrID + "_ToHeadCode", strlang, "CAPTION"))
             LTXTFromYear.Text = FnAsgnCaptn(xmlDoc, "From year", "FromYear", objTdll.FNReadResource(StrScrID + "_FromYear", strlang, "CAPTION"))
             LTXTToYear.Text = FnAsgnCaptn(xmlDoc, "To Year", "ToYear", objTdll.FNReadResource(StrScrID + "_ToYear", strlang, "CAPTION"))
-            LTXTFromHeadTXTCode.Text = FnAsgnCaptn(xmlDoc, "From HeadCode", "FromHeadCode", objTdll.FNReadResource(StrScrID + "_FromHeadCode", strlang, "CAPTION"))
+            LTXTFromHeadCode.Text = FnAsgnCaptn(xmlDoc, "From HeadCode", "FromHeadCode", objTdll.FNReadResource(StrScrID + "_FromHeadCode", strlang, "CAPTION"))
             LTXTBrID.Text = FnAsgnCaptn(xmlDoc, "BranchID", "BrID", objTdll.FNReadResource(StrScrID + "_BrID", strlang, "CAPTION"))
             LCBOFromMonth.Text = FnAsgnCaptn(xmlDoc, "From Month", "FromMonth", objTdll.FNReadResource(StrScrID + "_FromMonth", strlang, "CAPTION"))
             LCBOToMonth.Text = FnAsgnCaptn(xmlDoc, "To Month", "ToMonth", objTdll.FNReadResource(StrScrID + "_ToMonth", strlang, "CAPTION"))
@@ -1753,7 +1753,7 @@ Partial Public Class UL_FAS_subLdgr_Rpt
                 .Item("ToMonth") = CBOToMonth.SelectedItem.Value.ToString
                 .Item("FromYear") = CType(TXTFromYear, WebControls.TextBox).Text.ToString
                 .Item("ToYear") = CType(TXTToYear, WebControls.TextBox).Text.ToString
-                .Item("FromHeadCode") = CType(TXTFromHeadTXTCode, WebControls.TextBox).Text.ToString
+                .Item("FromHeadCode") = CType(TXTFromHeadCode, WebControls.TextBox).Text.ToString
                 .Item("ToHeadCode") = CType(TXTToHeadCode, WebControls.TextBox).Text.ToString
 
             End With
@@ -1808,7 +1808,7 @@ Partial Public Class UL_FAS_subLdgr_Rpt
                 CBOToMonth.Items.FindByValue(CType(FnChkDBNull(.Item("ToMonth"), "String"), String)).Selected = True
                 CType(TXTFromYear, WebControls.TextBox).Text = CType(FnChkDBNull(.Item("FromYear"), "String"), String)
                 CType(TXTToYear, WebControls.TextBox).Text = CType(FnChkDBNull(.Item("ToYear"), "String"), String)
-                CType(TXTFromHeadTXTCode, WebControls.TextBox).Text = CType(FnChkDBNull(.Item("FromHeadCode"), "String"), String)
+                CType(TXTFromHeadCode, WebControls.TextBox).Text = CType(FnChkDBNull(.Item("FromHeadCode"), "String"), String)
                 CType(TXTToHeadCode, WebControls.TextBox).Text = CType(FnChkDBNull(.Item("ToHeadCode"), "String"), String)
 
             End With
@@ -1859,7 +1859,7 @@ Partial Public Class UL_FAS_subLdgr_Rpt
             'ToYear
             CType(TXTToYear, WebControls.TextBox).Text = ""
             'FromHeadCode
-            CType(TXTFromHeadTXTCode, WebControls.TextBox).Text = ""
+            CType(TXTFromHeadCode, WebControls.TextBox).Text = ""
             'ToHeadCode
             CType(TXTToHeadCode, WebControls.TextBox).Text = ""
             HDN_HDU_PK_ID.Value = ""

@@ -23,7 +23,7 @@ Public Class ToolbarTests
         Assert.Equal({"Head Code|Head Name|Debit|Credit|Balance", "1001|Cash in Hand|900.00|0.00|900.00"}, Rows(ObjBrowser.Report()))
 
         ObjBrowser = Browser.OnScreen(Site, "clerk", "FAS Reports", "Sub Ledger Report")
-        ObjBrowser.Post("btnToolHidden", ("ToolTxt", "E"), ("CBOFromMonth", "01"), ("TXTFromYear", "2026"), ("CBOToMonth", "03"), ("TXTToYear", "2026"), ("TXTFromHeadTXTCode", "1001"), ("TXTToHeadCode", "2001"))
+        ObjBrowser.Post("btnToolHidden", ("ToolTxt", "E"), ("CBOFromMonth", "01"), ("TXTFromYear", "2026"), ("CBOToMonth", "03"), ("TXTToYear", "2026"), ("TXTFromHeadCode", "1001"), ("TXTToHeadCode", "2001"))
         Assert.Equal({"Head Code|Head Name|Sub Ledger|Debit|Credit|Balance", "1001|Cash in Hand|S01|5800.00|1200.00|4600.00", "1001|Cash in Hand|S02|300.00|0.00|300.00",
                       "1002|Balances with Banks|S01|10000.00|0.00|10000.00", "2001|Savings Deposits|S10|1000.00|7000.00|-6000.00", "2001|Savings Deposits|S11|0.00|4000.00|-4000.00"}, Rows(ObjBrowser.Report()))
 
@@ -76,8 +76,8 @@ Public Class ToolbarTests
         Dim IntAudits As Integer = Site.Query("SELECT 1 FROM AUDITTRAIL WHERE MNUID = 'MNU102' AND ACTION IN ('Clear', 'Print')").Count
         ObjBrowser.Post("btnToolHidden", ("ToolTxt", "P"), ("CBOFromMonth", "01"), ("TXTFromYear", "2026"))
         Assert.Null(ObjBrowser.Report())
-        ObjBrowser.Post("btnToolHidden", ("ToolTxt", "L"), ("TXTBrID", "BR002"), ("TXTFromHeadTXTCode", "1001"))
-        Assert.Equal({"", "", "", ""}, {ObjBrowser.Field("TXTBrID"), ObjBrowser.Field("TXTFromYear"), ObjBrowser.Field("TXTFromHeadTXTCode"), ObjBrowser.FormFields()("CBOFromMonth")})
+        ObjBrowser.Post("btnToolHidden", ("ToolTxt", "L"), ("TXTBrID", "BR002"), ("TXTFromHeadCode", "1001"))
+        Assert.Equal({"", "", "", ""}, {ObjBrowser.Field("TXTBrID"), ObjBrowser.Field("TXTFromYear"), ObjBrowser.Field("TXTFromHeadCode"), ObjBrowser.FormFields()("CBOFromMonth")})
         Assert.Equal(IntAudits + 2, Site.Query("SELECT 1 FROM AUDITTRAIL WHERE MNUID = 'MNU102' AND ACTION IN ('Clear', 'Print')").Count)
 
         ObjBrowser = Browser.OnScreen(Site, "admin", "Sample Reports", "Sample Report")
