@@ -662,15 +662,15 @@ Public Class UL_FAS_RptLedger_Rpt
         End Try
     End Sub
     Private Sub ProcExecuteAction()
-        Dim ResultArr As Object, DrDynamicPos As DataRow
+        Dim ResultArr As Object, DrCntl As DataRow
         Try
             ResultArr = FnExecuteValues()
             If ResultArr <> "-1" Then
                 Call FnShowMsgPage(Me.ToolTxt.Value.Trim)
             Else
-                DrDynamicPos = dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                Call ProcGenerateRpt(DrDynamicPos("URL"))
-                DrDynamicPos = Nothing
+                DrCntl = dsFlds.Tables("TBLCONTROLDEF").Rows(0)
+                Call ProcGenerateRpt(DrCntl("URL"))
+                DrCntl = Nothing
                 Call FnFocusToFirstCtl()
             End If
         Catch

@@ -70,16 +70,16 @@ Partial Public Class UL_FAS_subLdgr_Rpt
     '** 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '#Region " Variable Declaration "
-        Dim UsrGrpstr As String()
-        Dim EntLogGry As String
+        Dim Result As String()
+        Dim strScript As String
 
         '#Region " Login Checking "
         Try
-            Dim Strkey As String = "<script language=javascript> window.setTimeout('FnSessionEnded()'," & Session.Timeout * 60 * 1000 & ")</script>"
-            RegisterStartupScript("SessionExp", Strkey)
+            Dim StrJavaScript As String = "<script language=javascript> window.setTimeout('FnSessionEnded()'," & Session.Timeout * 60 * 1000 & ")</script>"
+            RegisterStartupScript("SessionExp", StrJavaScript)
             If Session("evUsrId") = "" Then
-                EntLogGry = "<SCRIPT language='javascript'>FnLinkUp('/UI_login.aspx')</SCRIPT>"
-                RegisterStartupScript("Login", EntLogGry)
+                strScript = "<SCRIPT language='javascript'>FnLinkUp('/UI_login.aspx')</SCRIPT>"
+                RegisterStartupScript("Login", strScript)
                 Exit Sub
             End If
             '#End Region
@@ -88,8 +88,8 @@ Partial Public Class UL_FAS_subLdgr_Rpt
                 FnInitScrSessions()
             End If
             Session("UNQID") = Session.SessionID
-            UsrGrpstr = objSecurity.FuncisMnuValid(Session("UNQID"), Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString(), Session("evBrId"), Session("evJobRole"), StrErrMsg)
-            If UsrGrpstr(0) <> "-1" Then ViewState("IsFromPostBack") = "True" : StrRtnErrMsg = UsrGrpstr(1) : FnShowMsgPage("PB") : Exit Sub
+            Result = objSecurity.FuncisMnuValid(Session("UNQID"), Session("evUsrId"), FnRetPageHdnVal(HdnPageQryStrVal.Value, 1), Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString(), Session("evBrId"), Session("evJobRole"), StrErrMsg)
+            If Result(0) <> "-1" Then ViewState("IsFromPostBack") = "True" : StrRtnErrMsg = Result(1) : FnShowMsgPage("PB") : Exit Sub
 
             If Session("evScrType") <> Nothing And Trim(Session("evScrType")) <> "" Then ViewState("ScrType") = Trim(Session("evScrType")) : Session("evScrType") = "" : HdnScrType.Value = Trim(ViewState("ScrType"))
             GetEntColFrmStorage()
@@ -366,7 +366,7 @@ Partial Public Class UL_FAS_subLdgr_Rpt
     '** 
     Private Sub btnHdnErrMsg_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnHdnErrMsg.ServerClick
         '#Region " btnHdnErrMsg_Click "
-        Dim strtest() As String
+        Dim arTaskParts() As String
         Try
             Dim result As String
             result = HdnErrMsgvalue.Value
@@ -382,15 +382,15 @@ Partial Public Class UL_FAS_subLdgr_Rpt
                     ViewState("IsFromPostBack") = "False"
                     Exit Sub
                 ElseIf Not IsNothing(ViewState("IsFromEvent")) Then
-                    strtest = ViewState("IsFromEvent").Split("#")
-                    Select Case strtest.Length
+                    arTaskParts = ViewState("IsFromEvent").Split("#")
+                    Select Case arTaskParts.Length
                         Case 0
                             ViewState("IsFromEvent") = "False"
                         Case 1
-                            ViewState("IsFromEvent") = strtest(0)
+                            ViewState("IsFromEvent") = arTaskParts(0)
                         Case 2
-                            ViewState("IsFromEvent") = strtest(0)
-                            SetFocus(strtest(1))
+                            ViewState("IsFromEvent") = arTaskParts(0)
+                            SetFocus(arTaskParts(1))
                     End Select
                 End If
                 If ViewState("IsFromEvent") <> "True" Then
@@ -618,7 +618,7 @@ Partial Public Class UL_FAS_subLdgr_Rpt
     '** 
     Private Sub ProcBtnUp()
         Dim DSt As New DataSet
-        Dim ScrUrl, EntLogGry As String
+        Dim ScrUrl, strScript As String
         Dim Mtype As String
         Dim ParentPageName As String
         Dim tmpStr As String
@@ -641,8 +641,8 @@ Partial Public Class UL_FAS_subLdgr_Rpt
                 End If
                 HdnPageQryStrVal.Value = tmpStr
                 DRow = Nothing
-                EntLogGry = "<SCRIPT language='javascript'>FnLinkUp('" & ParentPageName & "')</SCRIPT>"
-                RegisterStartupScript("UpMenu", EntLogGry)
+                strScript = "<SCRIPT language='javascript'>FnLinkUp('" & ParentPageName & "')</SCRIPT>"
+                RegisterStartupScript("UpMenu", strScript)
             End If
         Catch Ex As Exception
             '' Error Handler
@@ -660,7 +660,7 @@ Partial Public Class UL_FAS_subLdgr_Rpt
     '** 
     Private Sub ProcBtnClose()
         Dim DSt As New DataSet
-        Dim ScrUrl, EntLogGry As String
+        Dim ScrUrl, strScript As String
         Dim Mtype As String
         Dim ParentPageName As String
         Dim tmpStr As String
@@ -683,8 +683,8 @@ Partial Public Class UL_FAS_subLdgr_Rpt
                 End If
                 HdnPageQryStrVal.Value = tmpStr
                 DRow = Nothing
-                EntLogGry = "<SCRIPT language='javascript'>FnLinkUp('" & ParentPageName & "')</SCRIPT>"
-                RegisterStartupScript("CloseMenu", EntLogGry)
+                strScript = "<SCRIPT language='javascript'>FnLinkUp('" & ParentPageName & "')</SCRIPT>"
+                RegisterStartupScript("CloseMenu", strScript)
             End If
         Catch Ex As Exception
             Throw
@@ -2065,15 +2065,15 @@ Partial Public Class UL_FAS_subLdgr_Rpt
     '** 
     '** Called From                      :                                       
     Public Function FnExecuteTask(Optional ByVal IsFromPB As Boolean = False) As String
-        Dim EntLogGry As String
+        Dim strScript As String
         Try
             ViewState("ScrTaskName") = FnRtnColValue("evTaskName")
             If ViewState("ScrTaskName") <> "" Then
-                EntLogGry = "<SCRIPT language='javascript'>" & FnSplitTaskGrp(ViewState("ScrTaskName"), "FnExecuteTasks") & "</SCRIPT>"
+                strScript = "<SCRIPT language='javascript'>" & FnSplitTaskGrp(ViewState("ScrTaskName"), "FnExecuteTasks") & "</SCRIPT>"
                 If Not IsFromPB Then
-                    RegisterStartupScript("ExecuteTask", EntLogGry)
+                    RegisterStartupScript("ExecuteTask", strScript)
                 Else
-                    RegisterStartupScript("DefaultExecuteTask", EntLogGry)
+                    RegisterStartupScript("DefaultExecuteTask", strScript)
 
                 End If
                 FnSplitTaskGrp(ViewState("ScrTaskName"), "")

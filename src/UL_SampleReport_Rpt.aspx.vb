@@ -132,8 +132,7 @@ Public Class UL_SampleReport_Rpt
 #End Region
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            'Set a validation variable
-            Dim StrIsFlg As String
+            Dim StrJavaScript As String
             Dim strScript As String
             Dim StrBckPagName As String
             StrBckPagName = ""
@@ -148,8 +147,8 @@ Public Class UL_SampleReport_Rpt
             End If
 
             'Timeout Script
-            StrIsFlg = "<script language=javascript> window.setTimeout('FnSessionEnded()'," & Session.Timeout * 60 * 1000 & ")</script>"
-            Page.RegisterStartupScript("SessionExp", StrIsFlg)
+            StrJavaScript = "<script language=javascript> window.setTimeout('FnSessionEnded()'," & Session.Timeout * 60 * 1000 & ")</script>"
+            Page.RegisterStartupScript("SessionExp", StrJavaScript)
 
             'Check whether the User is Logged in or not
             If Session("evUsrId") = "" Then
