@@ -1425,14 +1425,14 @@ Public Class UL_FAS_RptLedger_Rpt
             End If
 
             DrCntl = dsFlds.Tables("TBLCONTROL").Rows(0)
-            DrCntl("OprBrID") = Me.HDNOprBrID.Value.ToString
-            DrCntl("BrID") = CType((Me.TXTBrID), TextBox).Text.ToString
-            DrCntl("FromMonth") = Me.CBOFromMonth.SelectedItem.Value.ToString
-            DrCntl("ToMonth") = Me.CBOToMonth.SelectedItem.Value.ToString
-            DrCntl("FromYear") = CType((Me.TXTFromYear), TextBox).Text.ToString
-            DrCntl("ToYear") = CType((Me.TXTToYear), TextBox).Text.ToString
-            DrCntl("FromHeadCode") = CType((Me.TXTFromHeadCode), TextBox).Text.ToString
-            DrCntl("ToHeadCode") = CType((Me.TXTToHeadCode), TextBox).Text.ToString
+            DrCntl("OprBrID") = Me.HDNOprBrID.Value
+            DrCntl("BrID") = Me.TXTBrID.Text
+            DrCntl("FromMonth") = Me.CBOFromMonth.SelectedItem.Value
+            DrCntl("ToMonth") = Me.CBOToMonth.SelectedItem.Value
+            DrCntl("FromYear") = Me.TXTFromYear.Text
+            DrCntl("ToYear") = Me.TXTToYear.Text
+            DrCntl("FromHeadCode") = Me.TXTFromHeadCode.Text
+            DrCntl("ToHeadCode") = Me.TXTToHeadCode.Text
             DrCntl = Nothing
 
 
@@ -1442,8 +1442,8 @@ Public Class UL_FAS_RptLedger_Rpt
             End If
             DrUrl = dsFlds.Tables("TBLCONTROLDEF").Rows(0)
 
-            DrUrl("HDU_PK_ID") = Me.HDN_HDU_PK_ID.Value.ToString
-            DrUrl("URL") = Me.HDN_URL.Value.ToString
+            DrUrl("HDU_PK_ID") = Me.HDN_HDU_PK_ID.Value
+            DrUrl("URL") = Me.HDN_URL.Value
             DrUrl = Nothing
 
             If dsFlds.Tables("TBLOMTASK").Rows.Count <= 0 Then drOMTasks = dsFlds.Tables("TBLOMTASK").NewRow : dsFlds.Tables("TBLOMTASK").Rows.Add(drOMTasks)
@@ -1469,15 +1469,15 @@ Public Class UL_FAS_RptLedger_Rpt
             If dsFlds.Tables("TBLCONTROL").Rows.Count <= 0 Then DrCntl = dsFlds.Tables("TBLCONTROL").NewRow : dsFlds.Tables("TBLCONTROL").Rows.Add(DrCntl)
             DrCntl = dsFlds.Tables("TBLCONTROL").Rows(0)
             Me.HDNOprBrID.Value = CType(FnChkDBNull(DrCntl("OprBrID"), "String"), String)
-            CType((Me.TXTBrID), TextBox).Text = CType(FnChkDBNull(DrCntl("BrID"), "String"), String)
+            Me.TXTBrID.Text = CType(FnChkDBNull(DrCntl("BrID"), "String"), String)
             Me.CBOFromMonth.ClearSelection()
             Me.CBOFromMonth.Items.FindByValue(CType(FnChkDBNull(DrCntl("FromMonth"), "String"), String)).Selected = True
             Me.CBOToMonth.ClearSelection()
             Me.CBOToMonth.Items.FindByValue(CType(FnChkDBNull(DrCntl("ToMonth"), "String"), String)).Selected = True
-            CType((Me.TXTFromYear), TextBox).Text = CType(FnChkDBNull(DrCntl("FromYear"), "String"), String)
-            CType((Me.TXTToYear), TextBox).Text = CType(FnChkDBNull(DrCntl("ToYear"), "String"), String)
-            CType((Me.TXTFromHeadCode), TextBox).Text = CType(FnChkDBNull(DrCntl("FromHeadCode"), "String"), String)
-            CType((Me.TXTToHeadCode), TextBox).Text = CType(FnChkDBNull(DrCntl("ToHeadCode"), "String"), String)
+            Me.TXTFromYear.Text = CType(FnChkDBNull(DrCntl("FromYear"), "String"), String)
+            Me.TXTToYear.Text = CType(FnChkDBNull(DrCntl("ToYear"), "String"), String)
+            Me.TXTFromHeadCode.Text = CType(FnChkDBNull(DrCntl("FromHeadCode"), "String"), String)
+            Me.TXTToHeadCode.Text = CType(FnChkDBNull(DrCntl("ToHeadCode"), "String"), String)
             DrCntl = Nothing
 
 
@@ -1509,13 +1509,13 @@ Public Class UL_FAS_RptLedger_Rpt
         Try
 
             Me.HDNOprBrID.Value = ""
-            CType((Me.TXTBrID), TextBox).Text = ""
+            Me.TXTBrID.Text = ""
             Me.CBOFromMonth.ClearSelection()
             Me.CBOToMonth.ClearSelection()
-            CType((Me.TXTFromYear), TextBox).Text = ""
-            CType((Me.TXTToYear), TextBox).Text = ""
-            CType((Me.TXTFromHeadCode), TextBox).Text = ""
-            CType((Me.TXTToHeadCode), TextBox).Text = ""
+            Me.TXTFromYear.Text = ""
+            Me.TXTToYear.Text = ""
+            Me.TXTFromHeadCode.Text = ""
+            Me.TXTToHeadCode.Text = ""
             Me.HDN_HDU_PK_ID.Value = ""
             Me.HDN_URL.Value = ""
         Catch
@@ -1535,7 +1535,7 @@ Public Class UL_FAS_RptLedger_Rpt
 
     Public Function FnFocusToFirstCtl()
         Try
-            If CType((Me.TXTBrID), TextBox).Enabled Then
+            If Me.TXTBrID.Enabled Then
                 Call SetFocus("TXTBrID")
             End If
         Catch

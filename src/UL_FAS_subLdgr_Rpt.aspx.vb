@@ -1747,14 +1747,14 @@ Partial Public Class UL_FAS_subLdgr_Rpt
                 dsFlds.Tables("TBLCONTROL").Rows.Add(drFlds)
             End If
             With dsFlds.Tables("TBLCONTROL").Rows(0)
-                .Item("OprBrID") = HDNOprBrID.Value.ToString
-                .Item("BrID") = CType(TXTBrID, WebControls.TextBox).Text.ToString
-                .Item("FromMonth") = CBOFromMonth.SelectedItem.Value.ToString
-                .Item("ToMonth") = CBOToMonth.SelectedItem.Value.ToString
-                .Item("FromYear") = CType(TXTFromYear, WebControls.TextBox).Text.ToString
-                .Item("ToYear") = CType(TXTToYear, WebControls.TextBox).Text.ToString
-                .Item("FromHeadCode") = CType(TXTFromHeadCode, WebControls.TextBox).Text.ToString
-                .Item("ToHeadCode") = CType(TXTToHeadCode, WebControls.TextBox).Text.ToString
+                .Item("OprBrID") = HDNOprBrID.Value
+                .Item("BrID") = TXTBrID.Text
+                .Item("FromMonth") = CBOFromMonth.SelectedItem.Value
+                .Item("ToMonth") = CBOToMonth.SelectedItem.Value
+                .Item("FromYear") = TXTFromYear.Text
+                .Item("ToYear") = TXTToYear.Text
+                .Item("FromHeadCode") = TXTFromHeadCode.Text
+                .Item("ToHeadCode") = TXTToHeadCode.Text
 
             End With
             ''
@@ -1764,8 +1764,8 @@ Partial Public Class UL_FAS_subLdgr_Rpt
                 dsFlds.Tables("TBLCONTROLDEF").Rows.Add(drFlds)
             End If
             With dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value.ToString
-                .Item("URL") = HDN_URL.Value.ToString
+                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value
+                .Item("URL") = HDN_URL.Value
             End With
             If dsFlds.Tables("TBLOMTASK").Rows.Count <= 0 Then
                 'Add Rows
@@ -1801,15 +1801,15 @@ Partial Public Class UL_FAS_subLdgr_Rpt
             End If
             With dsFlds.Tables("TBLCONTROL").Rows(0)
                 HDNOprBrID.Value = CType(FnChkDBNull(.Item("OprBrID"), "String"), String)
-                CType(TXTBrID, WebControls.TextBox).Text = CType(FnChkDBNull(.Item("BrID"), "String"), String)
+                TXTBrID.Text = CType(FnChkDBNull(.Item("BrID"), "String"), String)
                 CBOFromMonth.ClearSelection()
                 CBOFromMonth.Items.FindByValue(CType(FnChkDBNull(.Item("FromMonth"), "String"), String)).Selected = True
                 CBOToMonth.ClearSelection()
                 CBOToMonth.Items.FindByValue(CType(FnChkDBNull(.Item("ToMonth"), "String"), String)).Selected = True
-                CType(TXTFromYear, WebControls.TextBox).Text = CType(FnChkDBNull(.Item("FromYear"), "String"), String)
-                CType(TXTToYear, WebControls.TextBox).Text = CType(FnChkDBNull(.Item("ToYear"), "String"), String)
-                CType(TXTFromHeadCode, WebControls.TextBox).Text = CType(FnChkDBNull(.Item("FromHeadCode"), "String"), String)
-                CType(TXTToHeadCode, WebControls.TextBox).Text = CType(FnChkDBNull(.Item("ToHeadCode"), "String"), String)
+                TXTFromYear.Text = CType(FnChkDBNull(.Item("FromYear"), "String"), String)
+                TXTToYear.Text = CType(FnChkDBNull(.Item("ToYear"), "String"), String)
+                TXTFromHeadCode.Text = CType(FnChkDBNull(.Item("FromHeadCode"), "String"), String)
+                TXTToHeadCode.Text = CType(FnChkDBNull(.Item("ToHeadCode"), "String"), String)
 
             End With
             ''Control Definition End
@@ -1849,19 +1849,19 @@ Partial Public Class UL_FAS_subLdgr_Rpt
             'OPR_BrID
             HDNOprBrID.Value = ""
             'BrID
-            CType(TXTBrID, WebControls.TextBox).Text = ""
+            TXTBrID.Text = ""
             ' FromMonth
             CBOFromMonth.ClearSelection()
             'ToMonth
             CBOToMonth.ClearSelection()
             ' FromYear
-            CType(TXTFromYear, WebControls.TextBox).Text = ""
+            TXTFromYear.Text = ""
             'ToYear
-            CType(TXTToYear, WebControls.TextBox).Text = ""
+            TXTToYear.Text = ""
             'FromHeadCode
-            CType(TXTFromHeadCode, WebControls.TextBox).Text = ""
+            TXTFromHeadCode.Text = ""
             'ToHeadCode
-            CType(TXTToHeadCode, WebControls.TextBox).Text = ""
+            TXTToHeadCode.Text = ""
             HDN_HDU_PK_ID.Value = ""
             HDN_URL.Value = ""
         Catch
@@ -1879,7 +1879,7 @@ Partial Public Class UL_FAS_subLdgr_Rpt
     '** 
     Public Function FnFocusToFirstCtl()
         Try
-            If CType(TXTBrID, WebControls.WebControl).Enabled Then SetFocus("TXTBrID")
+            If TXTBrID.Enabled Then SetFocus("TXTBrID")
         Catch
             '' Error Handler
             Throw

@@ -1774,15 +1774,15 @@ Public Class UL_SampleReport_Rpt
                 dsFlds.Tables("TBLCONTROL").Rows.Add(dControlRow)
             End If
             With dsFlds.Tables("TBLCONTROL").Rows(0)
-                .Item("OprBrID") = HDNOprBrID.Value.ToString
-                .Item("DBrID") = DTXTBrID.Text.ToString
-                .Item("BrID") = TXTBrID.Text.ToString()
-                .Item("OptionType") = CBOOptionType.SelectedItem.Value.ToString()
-                .Item("AsOnDate") = TTDAsOnDate.Text.ToString()
-                .Item("AcctID") = TXTAcctID.Text.ToString()
-                .Item("FromDate") = TTDFromDate.Text.ToString()
-                .Item("ToDate") = TTDToDate.Text.ToString()
-                .Item("PrdID") = TXTPrdID.Text.ToString()
+                .Item("OprBrID") = HDNOprBrID.Value
+                .Item("DBrID") = DTXTBrID.Text
+                .Item("BrID") = TXTBrID.Text
+                .Item("OptionType") = CBOOptionType.SelectedItem.Value
+                .Item("AsOnDate") = TTDAsOnDate.Text
+                .Item("AcctID") = TXTAcctID.Text
+                .Item("FromDate") = TTDFromDate.Text
+                .Item("ToDate") = TTDToDate.Text
+                .Item("PrdID") = TXTPrdID.Text
             End With
 
             'Added TBLCONTROLDEF
@@ -1791,10 +1791,10 @@ Public Class UL_SampleReport_Rpt
                 dsFlds.Tables("TBLCONTROLDEF").Rows.Add(dDefRow)
             End If
             With dsFlds.Tables("TBLCONTROLDEF").Rows(0)
-                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value.ToString
-                .Item("URL") = HDN_URL.Value.ToString
-                .Item("DynTlBrChange") = HdnDynTlBrChange.Value.ToString
-                .Item("DisableAll") = HDNDisableAll.Value.ToString
+                .Item("HDU_PK_ID") = HDN_HDU_PK_ID.Value
+                .Item("URL") = HDN_URL.Value
+                .Item("DynTlBrChange") = HdnDynTlBrChange.Value
+                .Item("DisableAll") = HDNDisableAll.Value
             End With
 
             'Added TBLOMTASK
