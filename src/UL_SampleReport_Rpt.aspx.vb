@@ -210,10 +210,6 @@ Public Class UL_SampleReport_Rpt
                 'modified for reports
                 FnFillcombo(CBOOptionType, str_GblMnuId)
 
-                Dim AsOnDate As String = Format(TTDAsOnDate.Text, Global_asax.DateFormat)
-                Dim FromDate As String = Format(TTDFromDate.Text, Global_asax.DateFormat)
-                Dim ToDate As String = Format(TTDToDate.Text, Global_asax.DateFormat)
-
                 If Not Session("BtnTriggered") Is Nothing Then
                     If Session("BtnTriggered") = "btnGetIt" Then
                         Session.Remove("BtnTriggered")
