@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>Parent, Close and GetIt (jobs J7, J8, J9).</summary>
+''' <summary>Parent, Close and GetIt.</summary>
 <Collection("Site")>
 Public Class NavigationTests
     Private ReadOnly Site As SiteFixture

@@ -1,6 +1,6 @@
 Imports Xunit
 
-''' <summary>The sample screen's branch lookup and report export (jobs J10, J11).</summary>
+''' <summary>The sample screen's branch lookup and report export.</summary>
 <Collection("Site")>
 Public Class SampleScreenTests
     Private ReadOnly Site As SiteFixture

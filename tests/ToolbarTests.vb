@@ -1,6 +1,6 @@
 Imports Xunit
 
-''' <summary>The toolbar on the three screens: Execute, the conditions, the warning and its override, Clear, Print (jobs J3-J6).</summary>
+''' <summary>The toolbar on the three screens: Execute, the conditions, the warning and its override, Clear, Print.</summary>
 <Collection("Site")>
 Public Class ToolbarTests
     Private ReadOnly Site As SiteFixture
