@@ -300,7 +300,7 @@ Public Class UL_SampleReport_Rpt
         End Try
     End Sub
 
-    Function FOR_EXCEL_DEOANLOAD() As String
+    Function FOR_EXCEL_DOWNLOAD() As String
         Try
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString())
@@ -323,24 +323,20 @@ Public Class UL_SampleReport_Rpt
                 filetype = ".xls"
 
 
-                Dim dt As New Data.DataTable
                 dataSet.Tables(0).Columns.Remove(dataSet.Tables(0).Columns("BRNAMETITLE"))
                 dataSet.Tables(0).Columns.Remove(dataSet.Tables(0).Columns("RPTTITLE"))
                 dataSet.Tables(0).Columns.Remove(dataSet.Tables(0).Columns("RPTAUTOFORMAT"))
                 dataSet.Tables(0).Columns.Remove(dataSet.Tables(0).Columns("RPT_NAME"))
 
-                Dim oExcel As Object
-                Dim oBook As Object
-                Dim oSheet As Object
                 'early binding. Add Microsoft Excel 11.0 Object Library on the COM tab in the Add References dialog. 
                 Dim excel As Microsoft.Office.Interop.Excel.Application
-                Dim Workbooks As Microsoft.Office.Interop.Excel.Workbook
+                Dim Workbook As Microsoft.Office.Interop.Excel.Workbook
                 Dim sheet1 As Microsoft.Office.Interop.Excel.Worksheet
 
                 'Start a new workbook in Excel. 
                 excel = New Microsoft.Office.Interop.Excel.Application
-                Workbooks = excel.Workbooks.Add()
-                sheet1 = Workbooks.ActiveSheet
+                Workbook = excel.Workbooks.Add()
+                sheet1 = Workbook.ActiveSheet
                 'Add table headers going cell by cell. 
                 Dim cols As Integer = 0
                 Dim rows As Integer = 0
@@ -407,12 +403,11 @@ Public Class UL_SampleReport_Rpt
                 'Delete the file if it already exists. 
                 If System.IO.File.Exists(fullPath) Then System.IO.File.Delete(fullPath)
                 'Save the new file in the configured path. 
-                Workbooks.SaveAs(fullPath)
+                Workbook.SaveAs(fullPath)
                 excel.Workbooks.Open(fullPath)
                 excel.Visible = True
             Else
                 Dim strChildPage As String = "ok"
-                strChildPage = "ok"
                 Dim strChildPage2 As String = "ok"
                 Dim strChildPage3 As String = "ok"
                 Dim strScript As String
@@ -582,7 +577,6 @@ Public Class UL_SampleReport_Rpt
                 Else
                     StrRtnErrMsg = res(1)
                     Dim strChildPage As String = "ok"
-                    strChildPage = "ok"
                     Dim strChildPage2 As String = "ok"
                     Dim strChildPage3 As String = "ok"
                     Dim strScript As String

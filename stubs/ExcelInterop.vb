@@ -1,6 +1,6 @@
 ' STAND-IN for the Microsoft Excel object model (Microsoft.Office.Interop.Excel). Excel is a host
 ' program that cannot be had here; this plain stand-in holds only the members that
-' UL_SampleReport_Rpt.FOR_EXCEL_DEOANLOAD calls, keeps the cells in memory and saves them as
+' UL_SampleReport_Rpt.FOR_EXCEL_DOWNLOAD calls, keeps the cells in memory and saves them as
 ' tab-separated text. It is not Excel.
 Namespace Global.Microsoft.Office.Interop.Excel
 
