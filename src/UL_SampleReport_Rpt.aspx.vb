@@ -428,7 +428,6 @@ Public Class UL_SampleReport_Rpt
         Try
             FnAssignToDataset()
             FnChangeColValues("evDateTime", Format(Now.Date, Global_asax.DateFormat) & "  " & Now.TimeOfDay.ToString())
-            Dim reporttype As String = CBOOptionType.SelectedItem.Value.ToString()
             Dim res() As String = objOMan.FnSetToDBAutoExcel(objXmlMsg.FuncSetXMLString(ColnEntVar, dsFlds, StrErrMsg), blnAllowOverride)
             If res(0) = "CSV" Then
                 Dim dataSet As New Data.DataSet
@@ -460,7 +459,6 @@ Public Class UL_SampleReport_Rpt
                     builder.AppendLine()
                 Next
 
-                Dim autoformate As String = "csv"
                 Dim filetype As String = ".csv"
                 Dim optiontype As String = CBOOptionType.SelectedItem.Text
                 Response.Clear()
