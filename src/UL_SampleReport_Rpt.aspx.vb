@@ -1124,7 +1124,6 @@ Public Class UL_SampleReport_Rpt
         End Try
     End Sub
     Private Sub ProcAsgnValToCaptn(ByRef xmlDoc As System.Xml.XmlDocument)
-        Dim CtlName As String
         Try
             Dim StrMenuId As String = FnRetPageHdnVal(HdnPageQryStrVal.Value, 1)
 
